@@ -40,7 +40,7 @@ Public Class Form1
         pwd = pwd & s
         If InStr(file.Trim.ToLower, ".csd") Then
             Try
-                dec = Mid(fin.ToLower, 1, InStr(fin.ToLower, ".csd") - 1)
+                dec = Mid(fin, 1, InStr(fin.ToLower, ".csd") - 1)
                 DecFile(pwd, fin, dec)
                 System.IO.File.Delete(fin)
             Catch ex As Exception
@@ -196,7 +196,7 @@ Public Class Form1
                 End If
                 pwd = pwd & s
             End If
-            dout = Mid(fin.ToLower, 1, InStr(fin.ToLower, ".csd") - 1)
+            dout = Mid(fin, 1, InStr(fin.ToLower, ".csd") - 1)
             Try
                 DecFile(pwd, fin, dout)
                 System.IO.File.Delete(fin)
@@ -261,7 +261,7 @@ Public Class Form1
         End If
         If InStr(s.ToLower, ".csd") Then 'decrypt
             Try
-                delPath = Mid(dec.ToLower, 1, InStr(dec.ToLower, ".csd") - 1)
+                delPath = Mid(dec, 1, InStr(dec.ToLower, ".csd") - 1)
                 DecFile(pwd, dec, delPath)
                 System.IO.File.Delete(dec)
                 End
@@ -282,6 +282,10 @@ Public Class Form1
                 End
             End Try
         End If
+    End Sub
+
+    Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
+        Me.Close()
     End Sub
 
     Private Sub MenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem7.Click
