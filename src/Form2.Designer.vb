@@ -60,7 +60,6 @@ Partial Class Form2
         'TextBox1
         '
         Me.TextBox1.Location = New System.Drawing.Point(128, 70)
-        Me.TextBox1.MaxLength = 1
         Me.TextBox1.Name = "TextBox1"
         Me.TextBox1.Size = New System.Drawing.Size(24, 20)
         Me.TextBox1.TabIndex = 3
@@ -76,7 +75,6 @@ Partial Class Form2
         '
         'Button2
         '
-        Me.Button2.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Button2.Location = New System.Drawing.Point(144, 104)
         Me.Button2.Name = "Button2"
         Me.Button2.Size = New System.Drawing.Size(72, 24)
