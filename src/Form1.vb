@@ -29,6 +29,7 @@ Public Class Form1
         fin = file.Trim
         If GetSetting("ColdSteelDefender", "Settings", "DisablePassword", False) = False Then
             pwd = InputBox("Enter a Password", "Password")
+            If pwd = "" Then Exit Sub
         End If
         If GetSetting("ColdSteelDefender", "Settings", "UseUSBDrive", False) = True Then
             s = DriveSerialNumber(Mid(GetSetting("ColdSteelDefender", "Settings", "USBDriveLetter", "E"), 1, 1))
@@ -79,7 +80,7 @@ Public Class Form1
 
     Private Sub EncFile(ByVal pwd As String, ByVal fin As String, ByVal feout As String)
         Dim foutstream As System.IO.FileStream
-        foutstream = System.IO.File.OpenWrite(feout)
+        foutstream = System.IO.File.Create(feout)
 
         Dim fbyte As Byte
         Dim outbin As New System.IO.BinaryWriter(foutstream)
@@ -97,7 +98,13 @@ Public Class Form1
         ' Create the streams used for encryption.
         Dim encStream As New CryptoStream(foutstream, desencrypt, CryptoStreamMode.Write)
 
-        Dim infile As New System.IO.BinaryReader(System.IO.File.OpenRead(fin))
+        Dim infile As System.IO.BinaryReader
+        Try
+            infile = New System.IO.BinaryReader(System.IO.File.OpenRead(fin))
+        Catch
+            foutstream.Close()
+            Throw
+        End Try
 
         Try
             Try
@@ -110,9 +117,12 @@ Public Class Form1
                 encStream.Flush()
             End Try
         Finally
-            encStream.Close()
-            foutstream.Close()
-            infile.Close()
+            Try
+                encStream.Close()
+            Finally
+                foutstream.Close()
+                infile.Close()
+            End Try
         End Try
     End Sub
 
@@ -138,7 +148,13 @@ Public Class Form1
         Dim decStream As New CryptoStream(finstream, desdecrypt, CryptoStreamMode.Read)
 
         Dim infile As New System.IO.BinaryReader(decStream)
-        Dim outfile As New System.IO.BinaryWriter(System.IO.File.OpenWrite(fdout))
+        Dim outfile As System.IO.BinaryWriter
+        Try
+            outfile = New System.IO.BinaryWriter(System.IO.File.Create(fdout))
+        Catch
+            finstream.Close()
+            Throw
+        End Try
 
         Try
             Try
@@ -162,6 +178,7 @@ Public Class Form1
             fin = OpenFileDialog1.FileName
             If GetSetting("ColdSteelDefender", "Settings", "DisablePassword", False) = False Then
                 pwd = InputBox("Enter a Password", "Password")
+                If pwd = "" Then Exit Sub
             End If
             If GetSetting("ColdSteelDefender", "Settings", "UseUSBDrive", False) = True Then
                 s = DriveSerialNumber(Mid(GetSetting("ColdSteelDefender", "Settings", "USBDriveLetter", "E"), 1, 1))
@@ -172,8 +189,13 @@ Public Class Form1
                 pwd = pwd & s
             End If
             fout = fin & ".csd"
-            EncFile(pwd, fin, fout)
-            System.IO.File.Delete(fin)
+            Try
+                EncFile(pwd, fin, fout)
+                System.IO.File.Delete(fin)
+            Catch ex As Exception
+                System.IO.File.Delete(fout)
+                MessageBox.Show("Error encrypting file.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End If
     End Sub
 
@@ -187,6 +209,7 @@ Public Class Form1
             End If
             If GetSetting("ColdSteelDefender", "Settings", "DisablePassword", False) = False Then
                 pwd = InputBox("Enter a Password", "Password")
+                If pwd = "" Then Exit Sub
             End If
             If GetSetting("ColdSteelDefender", "Settings", "UseUSBDrive", False) = True Then
                 s = DriveSerialNumber(Mid(GetSetting("ColdSteelDefender", "Settings", "USBDriveLetter", "E"), 1, 1))
@@ -250,6 +273,7 @@ Public Class Form1
         If s.Trim = "" Then Exit Sub
         If GetSetting("ColdSteelDefender", "Settings", "DisablePassword", False) = False Then
             pwd = InputBox("Enter a Password", "Password")
+            If pwd = "" Then Exit Sub
         End If
         If GetSetting("ColdSteelDefender", "Settings", "UseUSBDrive", False) = True Then
             sp = DriveSerialNumber(Mid(GetSetting("ColdSteelDefender", "Settings", "USBDriveLetter", "E"), 1, 1))

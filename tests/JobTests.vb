@@ -4,6 +4,8 @@ Imports System.Runtime.InteropServices
 Public Class JobTests
     Implements IDisposable
 
+    Private Declare Function readlink Lib "libc" (ByVal path As String, ByVal target() As Byte, ByVal size As Integer) As Integer
+    Private closedTitle As String
     Private folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "My Files")
 
     Public Sub New()
@@ -32,6 +34,28 @@ Public Class JobTests
         Dim hdrop As IntPtr = Marshal.AllocHGlobal(block.Length)
         Marshal.Copy(block, 0, hdrop, block.Length)
         Assert.True(form.PreFilterMessage(Message.Create(form.Handle, ColdSteel.Form1.WM_DROPFILES, hdrop, IntPtr.Zero)))
+    End Sub
+
+    ' The files that the program holds open: the targets of its file descriptors.
+    Private Function OpenFiles() As String()
+        Dim target(4095) As Byte
+        Return Directory.GetFiles("/proc/self/fd").Select(Function(fd) System.Text.Encoding.UTF8.GetString(target, 0, Math.Max(0, readlink(fd, target, target.Length)))).ToArray()
+    End Function
+
+    ' Closes the next message box or password prompt, as its Cancel would, and keeps its title.
+    Private Sub CloseNextDialog()
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   For Each dialog As Form In Application.OpenForms
+                                       If dialog.Modal Then
+                                           timer.Dispose()
+                                           closedTitle = dialog.Text
+                                           dialog.Close()
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
     End Sub
 
     <Fact()> Public Sub DroppedFilesAreEncryptedAndComeBackUnderTheirOwnNames()
@@ -64,6 +88,42 @@ Public Class JobTests
         Assert.Equal(New String() {secret & ".csd"}, Directory.GetFiles(folder))
         Drop(form, secret & ".csd")
         Assert.Equal("third file", File.ReadAllText(secret))
+    End Sub
+
+    <Fact()> Public Sub DropReplacesLongerFilesOfTheOutputName()
+        Dim report As String = WriteFile("Report.txt", "new")
+        WriteFile("Report.txt.csd", New String("x"c, 1000))
+        Dim form As New ColdSteel.Form1
+
+        Drop(form, report)
+        WriteFile("Report.txt", "an older and longer file")
+        Drop(form, report & ".csd")
+        Assert.Equal(New String() {report}, Directory.GetFiles(folder))
+        Assert.Equal("new", File.ReadAllText(report))
+    End Sub
+
+    <Fact()> Public Sub DroppingALockedFileShowsTheErrorAndLeavesNothingOpen()
+        Dim report As String = WriteFile("Report.txt", "first file")
+        Dim form As New ColdSteel.Form1
+
+        Using New FileStream(report, FileMode.Open, FileAccess.Read, FileShare.None)
+            CloseNextDialog()
+            Drop(form, report)
+        End Using
+        Assert.Equal("Error", closedTitle)
+        Assert.Equal(New String() {report}, Directory.GetFiles(folder))
+        Assert.DoesNotContain(OpenFiles(), Function(name) name.StartsWith(report))
+    End Sub
+
+    <Fact()> Public Sub CancellingThePasswordLeavesTheFile()
+        SaveSetting("ColdSteelDefender", "Settings", "DisablePassword", False)
+        Dim report As String = WriteFile("Report.txt", "first file")
+        Dim form As New ColdSteel.Form1
+
+        CloseNextDialog()
+        Drop(form, report)
+        Assert.Equal("Password", closedTitle)
+        Assert.Equal(New String() {report}, Directory.GetFiles(folder))
     End Sub
 
     <Fact()> Public Sub SettingsOkSavesWhatIsSetAndShowsItAgain()
