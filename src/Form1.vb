@@ -7,7 +7,7 @@ Public Class Form1
     Private Declare Function DragQueryFile Lib "shell32.dll" Alias "DragQueryFile" (ByVal hdrop As IntPtr, ByVal ifile As Integer, ByVal fname As System.Text.StringBuilder, ByVal fnsize As Integer) As Integer
     Private Declare Sub DragFinish Lib "Shell32.dll" Alias "DragFinish" (ByVal hdrop As IntPtr)
     Public frm2 As New Form2()
-    Private Shared clientDESCryptoServiceProvider As TripleDESCryptoServiceProvider
+    Private Shared tripleDESProvider As TripleDESCryptoServiceProvider
 
     Public Sub New()
         MyBase.New()
@@ -20,7 +20,7 @@ Public Class Form1
         Application.AddMessageFilter(Me)
         DragAcceptFiles(Me.Handle, True)
 
-        clientDESCryptoServiceProvider = New TripleDESCryptoServiceProvider()
+        tripleDESProvider = New TripleDESCryptoServiceProvider()
     End Sub
 
     Public Sub HandleDroppedFiles(ByVal file As String)
@@ -74,8 +74,8 @@ Public Class Form1
 
     Private Sub SetKey(ByVal pwd As String, ByVal salt() As Byte)
         Dim pdb As New PasswordDeriveBytes(pwd, salt)
-        clientDESCryptoServiceProvider.Key = pdb.GetBytes(clientDESCryptoServiceProvider.LegalKeySizes(0).MaxSize \ 8)
-        clientDESCryptoServiceProvider.IV = pdb.GetBytes(clientDESCryptoServiceProvider.BlockSize \ 8)
+        tripleDESProvider.Key = pdb.GetBytes(tripleDESProvider.LegalKeySizes(0).MaxSize \ 8)
+        tripleDESProvider.IV = pdb.GetBytes(tripleDESProvider.BlockSize \ 8)
     End Sub
 
     Private Sub EncFile(ByVal pwd As String, ByVal fin As String, ByVal feout As String)
@@ -94,7 +94,7 @@ Public Class Form1
         Catch
         End Try
         ' Create an encryptor to perform the stream transform.
-        Dim desencrypt As ICryptoTransform = clientDESCryptoServiceProvider.CreateEncryptor()
+        Dim desencrypt As ICryptoTransform = tripleDESProvider.CreateEncryptor()
         ' Create the streams used for encryption.
         Dim encStream As New CryptoStream(foutstream, desencrypt, CryptoStreamMode.Write)
 
@@ -143,7 +143,7 @@ Public Class Form1
             Throw
         End Try
 
-        Dim desdecrypt As ICryptoTransform = clientDESCryptoServiceProvider.CreateDecryptor()
+        Dim desdecrypt As ICryptoTransform = tripleDESProvider.CreateDecryptor()
         ' Create the streams used for decryption.
         Dim decStream As New CryptoStream(finstream, desdecrypt, CryptoStreamMode.Read)
 
