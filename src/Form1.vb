@@ -247,7 +247,7 @@ Public Class Form1
     End Function
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim s, sp, dec, enc, delPath, pwd As String
+        Dim s, sp, fin, enc, dec, pwd As String
         Dim i, total As Integer
         Dim eval As String = "This copy of Cold Steel Defender is unregisterd.  In the registered non-evaluation version this message is removed.  Thank you for evaluating our software!"
         total = 0
@@ -268,8 +268,8 @@ Public Class Form1
         End If
         MsgBox(eval, MsgBoxStyle.Information, "Evaluation")
         s = Command()
-        dec = s.Trim
-        dec = dec.Replace(Chr(34), "")
+        fin = s.Trim
+        fin = fin.Replace(Chr(34), "")
         If s.Trim = "" Then Exit Sub
         If GetSetting("ColdSteelDefender", "Settings", "DisablePassword", False) = False Then
             pwd = InputBox("Enter a Password", "Password")
@@ -285,20 +285,20 @@ Public Class Form1
         End If
         If InStr(s.ToLower, ".csd") Then 'decrypt
             Try
-                delPath = Mid(dec, 1, InStr(dec.ToLower, ".csd") - 1)
-                DecFile(pwd, dec, delPath)
-                System.IO.File.Delete(dec)
+                dec = Mid(fin, 1, InStr(fin.ToLower, ".csd") - 1)
+                DecFile(pwd, fin, dec)
+                System.IO.File.Delete(fin)
                 End
             Catch ex As Exception
                 MessageBox.Show("Error decrypting file.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                System.IO.File.Delete(delPath)
+                System.IO.File.Delete(dec)
                 End
             End Try
         Else 'encrypt
             Try
-                enc = dec & ".csd"
-                EncFile(pwd, dec, enc)
-                System.IO.File.Delete(dec)
+                enc = fin & ".csd"
+                EncFile(pwd, fin, enc)
+                System.IO.File.Delete(fin)
                 End
             Catch ex As Exception
                 MessageBox.Show("Error encrypting file.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
